@@ -193,12 +193,12 @@ Public Class FrmMain
         If pArray.Count = 0 Then Return
 
         '准备
-        Dim outPath = $"{Application.StartupPath}\Img"
+        Dim outPath = Path.Combine(Application.StartupPath, "Img")
         ' Station ID padded to four digits plus a timestamp to the second, e.g. station 12
         ' gives "0012_yyyyMMddHHmmss.jpg"; commits at the same station within one second
         ' produce the same name.
         Dim imgName = $"{_utsApp.ProcessStation.StationID:D4}_{Now:yyyyMMddHHmmss}.jpg"
-        Dim imgNamePath = $"{outPath}\{imgName}"
+        Dim imgNamePath = Path.Combine(outPath, imgName)
         ' One image path is shared by every serial in this commit.
         Dim imgFtppath = $"/uts_belnerio/Image/Q1/{_utsApp.ProcessStation.ParentProject.Index:D4}/{imgName}"
 

@@ -20,11 +20,11 @@ Public Class FtpService
 
         'loadPath 本地准备传输的文件路径 
 
-        Using ftp As New FtpClient(_ftpHost, _ftpPort, _ftpUser, _ftpPwd)
+        Using ftp As New FtpClient(_ftpHost, _ftpUser, _ftpPwd, _ftpPort)
 
             ' In Auto mode FluentFTP tries explicit TLS first and falls back to plain FTP if the
             ' server refuses it.
-            ftp.EncryptionMode = FtpEncryptionMode.Auto
+            ftp.Config.EncryptionMode = FtpEncryptionMode.Auto
             ftp.Connect()
             ' An existing remote file is replaced. The True argument creates missing remote
             ' folders.
@@ -37,8 +37,8 @@ Public Class FtpService
         'loadPath 本地准备传输的文件路径 
 
 
-        Using ftp As New FtpClient(_ftpHost, _ftpPort, _ftpUser, _ftpPwd)
-            ftp.EncryptionMode = FtpEncryptionMode.Auto
+        Using ftp As New FtpClient(_ftpHost, _ftpUser, _ftpPwd, _ftpPort)
+            ftp.Config.EncryptionMode = FtpEncryptionMode.Auto
             ftp.Connect()
             ' If the local file already exists, the download continues from its current length
             ' instead of starting over.

@@ -1,0 +1,20 @@
+Namespace My
+    ' Stand-in for My.Computer.Keyboard.SendKeys: Mono's SendKeys types '\' for '|' and has no
+    ' working way to type '|', so the text goes straight into the focused text box.
+    Partial Friend Class MyComputer
+        Public Shadows ReadOnly Property Keyboard As New TextKeyboard
+    End Class
+
+    Friend Class TextKeyboard
+        Inherits Global.Microsoft.VisualBasic.Devices.Keyboard
+
+        ''' <summary>Types the text at the caret of the focused text box of the active form.</summary>
+        Public Shadows Sub SendKeys(keys As String)
+            Dim focused As Control = Form.ActiveForm
+            While TypeOf focused Is ContainerControl AndAlso DirectCast(focused, ContainerControl).ActiveControl IsNot Nothing
+                focused = DirectCast(focused, ContainerControl).ActiveControl
+            End While
+            If TypeOf focused Is TextBoxBase Then DirectCast(focused, TextBoxBase).SelectedText = keys
+        End Sub
+    End Class
+End Namespace

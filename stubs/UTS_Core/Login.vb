@@ -23,7 +23,7 @@ Namespace UTSModule.Login
             ClientSize = New Size(260, 120)
             FormBorderStyle = FormBorderStyle.FixedDialog
             StartPosition = FormStartPosition.CenterScreen
-            Dim btnOk As New Button With {.Name = "BtnOK", .Text = "OK", .Location = New Point(90, 80)}
+            Dim btnOk As New Button With {.Text = "OK", .Location = New Point(90, 80)}
             Dim btnCancel As New Button With {.Text = "Cancel", .Location = New Point(170, 80), .DialogResult = DialogResult.Cancel}
             AddHandler btnOk.Click, AddressOf BtnOk_Click
             Controls.AddRange({New Label With {.Text = "User", .Location = New Point(15, 18), .Width = 70}, _txtUser,

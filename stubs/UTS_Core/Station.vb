@@ -43,7 +43,7 @@ Namespace UTSModule.Station
             Text = "Station"
             ClientSize = New Size(260, 205)
             FormBorderStyle = FormBorderStyle.FixedDialog
-            StartPosition = FormStartPosition.CenterParent
+            StartPosition = FormStartPosition.CenterScreen
             Dim btnOk As New Button With {.Text = "OK", .Location = New Point(92, 172)}
             Dim btnCancel As New Button With {.Text = "Cancel", .Location = New Point(173, 172), .DialogResult = DialogResult.Cancel}
             AddHandler btnOk.Click, Sub()

@@ -8,13 +8,15 @@ Namespace My
     Friend Class TextKeyboard
         Inherits Global.Microsoft.VisualBasic.Devices.Keyboard
 
-        ''' <summary>Types the text at the caret of the focused text box of the active form.</summary>
+        ''' <summary>Types the text at the caret of the focused text box of an open form.</summary>
         Public Shadows Sub SendKeys(keys As String)
-            Dim focused As Control = Form.ActiveForm
-            While TypeOf focused Is ContainerControl AndAlso DirectCast(focused, ContainerControl).ActiveControl IsNot Nothing
-                focused = DirectCast(focused, ContainerControl).ActiveControl
-            End While
-            If TypeOf focused Is TextBoxBase Then DirectCast(focused, TextBoxBase).SelectedText = keys
+            For Each form As Form In System.Windows.Forms.Application.OpenForms
+                Dim focused As Control = form
+                While TypeOf focused Is ContainerControl AndAlso DirectCast(focused, ContainerControl).ActiveControl IsNot Nothing
+                    focused = DirectCast(focused, ContainerControl).ActiveControl
+                End While
+                If focused.Focused AndAlso TypeOf focused Is TextBoxBase Then DirectCast(focused, TextBoxBase).SelectedText = keys
+            Next
         End Sub
     End Class
 End Namespace

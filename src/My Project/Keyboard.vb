@@ -1,6 +1,6 @@
+' Stand-in for My.Computer.Keyboard.SendKeys: Mono's SendKeys types '\' for '|' and has no
+' working way to type '|', so the text goes straight into the focused text box.
 Namespace My
-    ' Stand-in for My.Computer.Keyboard.SendKeys: Mono's SendKeys types '\' for '|' and has no
-    ' working way to type '|', so the text goes straight into the focused text box.
     Partial Friend Class MyComputer
         Public Shadows ReadOnly Property Keyboard As New TextKeyboard
     End Class

@@ -49,9 +49,8 @@ Public Class CheckRecorder
 
                 Dim table As DataTable = connector.ExecuteDataTable(sqlString)
                 For Each row As DataRow In table.Rows
-                    ' Add throws if a reason is already in the dictionary, so this expects that
-                    ' none of the loaded reasons is counted yet.
-                    _failTipDictionary.Add(row(String.Format("{0}", DbTableModel.Customer.TestLogTable.ColNamesEnum.ErrorTips)).ToString(), CInt(row("count")))
+                    ' A reason that is already counted takes the table's count.
+                    _failTipDictionary(row(String.Format("{0}", DbTableModel.Customer.TestLogTable.ColNamesEnum.ErrorTips)).ToString()) = CInt(row("count"))
                 Next
                 connector.Close()
             End Using

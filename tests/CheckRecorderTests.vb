@@ -27,7 +27,11 @@ Public Class CheckRecorderTests
         recorder.Commit("Scratch")
         recorder.ReloadFailString()
         Assert.Equal({"Scratch", "dent"}, recorder.UpdateFailStrings())
+        ' Reasons already counted take the table's counts, again at every reload.
         recorder.TestLogTableName = FailedRowsTable(2)
-        Assert.Throws(Of ArgumentException)(AddressOf recorder.ReloadFailString)
+        recorder.ReloadFailString()
+        recorder.ReloadFailString()
+        recorder.Commit("Dent")
+        Assert.Equal({"Scratch", "Dent", "dent"}, recorder.UpdateFailStrings())
     End Sub
 End Class

@@ -178,10 +178,10 @@ Public Class UtsAppForm
 
     ''' <summary>
     ''' Needs ShowLoginForm and RegisterApp to have run first for the user, service index and app
-    ''' name.
+    ''' name. With no account the user is left unset.
     ''' </summary>
     Private Sub InitializeTestResult()
-        _testResult.UserID = Account.UserId
+        If Account IsNot Nothing Then _testResult.UserID = Account.UserId
         _testResult.ServiceID = _serviceIndex
         _testResult.AppName = _appName
     End Sub

@@ -1,3 +1,5 @@
+Imports UTS_Core.UTSModule
+
 Public Class StartTests
     <Fact>
     Sub InitializeSignsInAndLoadsTheLines()
@@ -11,11 +13,21 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Sub CancelAtSignInQuits()
+    Sub CancelAtSignInQuitsAndNoSignInFormLeavesTheUserUnset()
         Using app As New UtsAppForm
             Dim ex As Exception = Nothing
             Answering(Sub() ex = Record.Exception(AddressOf app.Initialize), user:=Nothing)
             Assert.Equal("User Quit!", ex.Message)
         End Using
+        Login.LoginParams.IsShowLoginForm = False
+        Try
+            Using app As New UtsAppForm
+                app.Initialize()
+                Assert.Equal({"Q1", "Q2", "Q3"}, app.ProductionLines.GetLineNames())
+                Assert.Equal(0, app.TestResult.UserID)
+            End Using
+        Finally
+            Login.LoginParams.IsShowLoginForm = True
+        End Try
     End Sub
 End Class

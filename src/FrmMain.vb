@@ -373,10 +373,13 @@ Public Class FrmMain
 
 
     Private Sub CboProductionLine_DropDown(sender As Object, e As EventArgs) Handles CboProductionLines.DropDown
-        ' The line list is reloaded each time it opens, replacing the earlier names.
+        ' The line list is reloaded each time it opens, replacing the earlier names; the chosen
+        ' line stays selected while it is still in the list.
+        Dim line As String = CboProductionLines.Text
         _utsApp.ProductionLines.LoadProductionLines()
         CboProductionLines.Items.Clear()
         CboProductionLines.Items.AddRange(_utsApp.ProductionLines.GetLineNames)
+        CboProductionLines.SelectedIndex = CboProductionLines.Items.IndexOf(line)
     End Sub
 
     Private Sub CboProductionLines_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CboProductionLines.SelectedIndexChanged
@@ -384,7 +387,7 @@ Public Class FrmMain
     End Sub
 
     ''' <summary>
-    ''' Runs for the life of the process on a pool thread; an empty frame disposes the camera so
+    ''' Runs on a pool thread until the form is closed; an empty frame disposes the camera so
     ''' the next pass creates it again.
     ''' </summary>
     Private Sub OpenVideoThread(state As Object)
@@ -426,14 +429,27 @@ Public Class FrmMain
                     ' 图像上下左右翻转
                     Cv2.Flip(img, img, -1)
 
-                    ' 将图像设置到 PicProduct
-                    PicProduct.BackgroundImageLayout = ImageLayout.Stretch
-                    PicProduct.BackgroundImage = BitmapConverter.ToBitmap(img)
+                    ' 将图像设置到 PicProduct，在界面线程上更换并释放上一帧
+                    Dim frame As Bitmap = BitmapConverter.ToBitmap(img)
+                    Try
+                        PicProduct.Invoke(Sub()
+                                              Dim shown As Image = PicProduct.BackgroundImage
+                                              PicProduct.BackgroundImageLayout = ImageLayout.Stretch
+                                              PicProduct.BackgroundImage = frame
+                                              shown?.Dispose()
+                                          End Sub)
+                    Catch ex As Exception When IsDisposed OrElse Not IsHandleCreated
+                        ' 窗体已关闭
+                        Exit Do
+                    End Try
 
                     SyncLock _imglock
                         ' A separate bitmap from the displayed one is kept for BtnCommit to
-                        ' save.
-                        _lastImg = BitmapConverter.ToBitmap(img.Clone)
+                        ' save; the one it replaces is released.
+                        _lastImg?.Dispose()
+                        Using copy As Mat = img.Clone
+                            _lastImg = BitmapConverter.ToBitmap(copy)
+                        End Using
                     End SyncLock
                 End If
             End Using
@@ -444,6 +460,7 @@ Public Class FrmMain
             ' 释放不再需要的资源 (帮助减少 Out of Memory 错误)
             GC.Collect()
         Loop
+        _camera?.Dispose()
     End Sub
 
     ''' <summary>

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Reflection
+Imports OpenCvSharp
 Imports UTS_Core.UTSModule.Test.TestResult
 
 Public Class CommitTests
@@ -34,6 +35,8 @@ Public Class CommitTests
             Assert.Empty(Rows("TestLog_0001_0001", "S2"))
 
             frm.CboProductionLines.SelectedItem = "Q1"
+            ' Opening the line list again keeps Q1 chosen.
+            GetType(ComboBox).GetMethod("OnDropDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.CboProductionLines, {EventArgs.Empty})
             frm.RtxBarcodeSn.Focus()
             frm.RtxBarcodeSn.Text = "S1"
             frm.RtxBarcodeSn.SelectionStart = 2
@@ -60,6 +63,39 @@ Public Class CommitTests
             Assert.Matches("^0001 \d{4}_\d\d:\d\d:\d\d 01-01 000101       S1 Pass$", frm.RtxRecord.Lines(0))
             frm.Close()
         End Using
+    End Sub
+
+    <Fact>
+    Sub FramesAreShownOnTheFormsThreadAndTheOldOnesReleased()
+        Dim video As String = Path.Combine(Path.GetTempPath(), "frames.avi")
+        Using writer As New VideoWriter(video, VideoCaptureAPIs.OPENCV_MJPEG, FourCC.MJPG, 20, New OpenCvSharp.Size(16, 16))
+            For i As Integer = 1 To 9
+                writer.Write(New Mat(16, 16, MatType.CV_8UC3, Scalar.All(i * 25)))
+            Next
+        End Using
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            Using frm As New FrmMain
+                Field("_camera").SetValue(frm, New VideoCapture(video))
+                Answering(AddressOf frm.Show)
+                Dim firstShown As Image = Nothing, firstKept As Bitmap = Nothing
+                Dim until As Date = Now.AddSeconds(10)
+                Do While Now < until AndAlso (firstKept Is Nothing OrElse firstKept Is Field("_lastImg").GetValue(frm))
+                    Application.DoEvents()
+                    If firstKept Is Nothing AndAlso frm.PicProduct.BackgroundImage IsNot Nothing Then
+                        firstShown = frm.PicProduct.BackgroundImage
+                        firstKept = CType(Field("_lastImg").GetValue(frm), Bitmap)
+                    End If
+                Loop
+                Assert.NotNull(firstKept)
+                Assert.NotSame(firstKept, Field("_lastImg").GetValue(frm))
+                Assert.Throws(Of ArgumentException)(Function() firstKept.Width)
+                Assert.NotSame(firstShown, frm.PicProduct.BackgroundImage)
+                Assert.Throws(Of ArgumentException)(Function() firstShown.Width)
+            End Using
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
     End Sub
 
     <Fact>

@@ -100,7 +100,7 @@ Public Class FrmMain
         _checkStatistics.AddStatisticsObserver(Me)
 
         _utsApp = New UtsAppForm
-        _utsApp.AddStatisticsObserver(Me)
+        _utsApp.AddStationObserver(Me)
 
         '加载此产线的USTForm，并初始化LabKey
         Try

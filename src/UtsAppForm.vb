@@ -36,15 +36,15 @@ Public Class UtsAppForm
         _productionLines = New Production.ProductionLines()
     End Sub
 
-    Public Sub AddStatisticsObserver(observer As IProcessStation)
+    Public Sub AddStationObserver(observer As IProcessStation)
         _observerList.Add(observer)
     End Sub
 
-    Public Sub RemoveStatisticsObserver(observer As IProcessStation)
+    Public Sub RemoveStationObserver(observer As IProcessStation)
         _observerList.Remove(observer)
     End Sub
 
-    Public Sub ClearStatisticsObserver()
+    Public Sub ClearStationObserver()
         _observerList.Clear()
     End Sub
 

@@ -12,7 +12,7 @@ Public Class StationTests
     Sub LoadStationCreatesItsTableAndTellsTheObservers()
         Using app As UtsAppForm = SignedIn()
             Dim observer As New Observer
-            app.AddStatisticsObserver(observer)
+            app.AddStationObserver(observer)
             app.LoadStation("BLV-12", "A1")
             Assert.Equal(1, observer.Count)
             Assert.Equal("TestLog_0001_0001", app.TestLogTableName)
@@ -26,7 +26,7 @@ Public Class StationTests
     Sub UnknownOrBlankNamesKeepTheStation()
         Using app As UtsAppForm = SignedIn()
             Dim observer As New Observer
-            app.AddStatisticsObserver(observer)
+            app.AddStationObserver(observer)
             app.LoadStation("BLV-12", "A2")
             Dim station = app.ProcessStation
             app.LoadStation("BLV-12", "Z9")

@@ -25,7 +25,7 @@ Public Class FrmMain
     ''' <summary>
     ''' Separates serials in RtxBarcodeSn; Enter inserts it and BtnCommit splits on it.
     ''' </summary>
-    Private _snSqliteChar As Char = "|"c
+    Private _snSeparator As Char = "|"c
 
     Private _camera As VideoCapture
     Private _lastImg As Bitmap
@@ -159,11 +159,11 @@ Public Class FrmMain
         Next
     End Sub
 
-    Private Sub RtxDUT_SN_KeyDown(sender As Object, e As KeyEventArgs) Handles RtxBarcodeSn.KeyDown
+    Private Sub RtxBarcodeSn_KeyDown(sender As Object, e As KeyEventArgs) Handles RtxBarcodeSn.KeyDown
         If e.KeyCode = Keys.Enter AndAlso Not String.IsNullOrWhiteSpace(RtxBarcodeSn.Text) Then
             ' Enter on non-empty text types the separator instead of a newline, so several
             ' scans build up as "A|B|C" in one box.
-            My.Computer.Keyboard.SendKeys($"{_snSqliteChar}")
+            My.Computer.Keyboard.SendKeys($"{_snSeparator}")
             e.SuppressKeyPress = True
             e.Handled = True
         End If
@@ -187,7 +187,7 @@ Public Class FrmMain
         End If
 
         '拆分序列号，即同时录入多个产品
-        Dim pArray As String() = barcodes.Split({_snSqliteChar}, StringSplitOptions.RemoveEmptyEntries)
+        Dim pArray As String() = barcodes.Split({_snSeparator}, StringSplitOptions.RemoveEmptyEntries)
         ' RemoveEmptyEntries drops empty pieces, so "A||B|" gives two serials; text made only
         ' of separators gives none and nothing is committed.
         If pArray.Count = 0 Then Return

@@ -243,7 +243,7 @@ Public Class FrmMain
                              _utsApp.ProcessStation.StationID,
                              _utsApp.TestResult.OrderID,
                              _utsApp.TestResult.DUT_SN,
-                             $"Pass")
+                             "Pass")
 
                 ' e.g. index 3, station 7, order 42 gives "03-07-000042-<SN> 录入成功".
                 LblResult.Text = $"{_utsApp.ProcessStation.ParentProject.Index:D2}-{_utsApp.ProcessStation.StationID:D2}-{_utsApp.TestResult.OrderID:D6}-{_utsApp.TestResult.DUT_SN} 录入成功"
@@ -277,8 +277,7 @@ Public Class FrmMain
 
         '填入开始时间、产线、产品与结果
         '开始时间
-        Dim pid As Integer = _utsApp.ProductionLine(CboProductionLines.Text).ID
-        _utsApp.TestResult.ProductionLineID = pid
+        _utsApp.TestResult.ProductionLineID = _utsApp.ProductionLine(CboProductionLines.Text).ID
         _utsApp.TestResult.StartTime = Now
         _utsApp.TestResult.DUT_SN = barcodeSn
         _utsApp.TestResult.TestResult = TestResult.TestResultEnum.Pass
